@@ -1,0 +1,37 @@
+Imports FavoritesServerControl
+
+Public Class _Default
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'Put user code to initialize the page here
+    End Sub
+
+    Private Sub LeftMenu_LogonCompleted(ByVal Username As String) Handles LeftMenu.LogonCompleted
+        FavoritesServerControl1.UserID = Username
+    End Sub
+
+    Private Sub LeftMenu_LogoffCompleted() Handles LeftMenu.LogoffCompleted
+        FavoritesServerControl1.UserID = String.Empty
+        FavoritesServerControl1.IsReadOnly = True
+    End Sub
+
+    Private Sub FavoritesServerControl1_CalledWithNoUser() Handles FavoritesServerControl1.CalledWithNoUser
+        LeftMenu.SignIn.SignInImage_Click(Nothing, Nothing)
+    End Sub
+End Class
