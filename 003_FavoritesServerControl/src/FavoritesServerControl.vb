@@ -143,7 +143,7 @@ Public Class FavoritesServerControl
 			'Get License Key
 			LicenseeName = ConfigurationSettings.AppSettings("FavoritesServiceLicenseeName")
 			LicenseePassword = ConfigurationSettings.AppSettings("FavoritesServiceLicenseePassword")
-			LicenseKey = Logon.Login(LicenseeName, LicenseePassword)
+			LicenseKey = Logon.Logon(LicenseeName, LicenseePassword)
 
 			Page.Application("FavoritesServerControl_LicenseKey") = LicenseKey
 			GetLicenseKey = True

@@ -1,0 +1,2 @@
+<%@ Control Inherits="SeltaRel.SeltaRelBanner" %>
+<h1>SeltaRel</h1>

@@ -1,0 +1,3 @@
+<%@ Control Inherits="SeltaRel.SeltaRelBaseMenu" %>
+<%@ Register TagPrefix="sr" TagName="SignInBanner" Src="SignInBanner.ascx" %>
+<sr:SignInBanner id="SignIn" runat="server" />

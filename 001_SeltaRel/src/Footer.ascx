@@ -1,0 +1,2 @@
+<%@ Control Inherits="SeltaRel.SeltaRelFooter" %>
+<p>SeltaRel</p>
