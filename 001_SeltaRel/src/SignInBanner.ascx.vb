@@ -20,6 +20,8 @@ Public MustInherit Class SeltaRelSignInBanner
                 Dim theCookie As New HttpCookie("LogonUser", Value)
                 theCookie.Path = String.Empty
                 Response.Cookies.Add(theCookie)
+                'Mono's host does not copy a response cookie into the request, so the getter reads it here
+                Request.Cookies.Set(theCookie)
             Else
                 Dim theCookie As New HttpCookie("LogonUser", Me.UserID())
                 theCookie.Expires = Now()

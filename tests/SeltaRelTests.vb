@@ -1,0 +1,146 @@
+Imports System.Net
+Imports FavoritesServerControl.com.seltarel.www
+Imports FavoritesServerControl.com.seltarel.www1
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>The jobs of the SeltaRel page at http://127.0.0.1:8080/Default.aspx.</summary>
+Public Class SeltaRelTests
+    Public Const Site As String = "http://127.0.0.1:8080/Default.aspx"
+    Public Const Control As String = "FavoritesServerControl1"
+
+    ''' <summary>A user name that no other test uses.</summary>
+    Public Shared Function NewName() As String
+        Return "User" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    ''' <summary>Opens the sign-in fields and logs Name in through the page's left menu.</summary>
+    Public Shared Function SignIn(ByVal Page As Browser, ByVal Name As String) As String
+        If Page.Page Is Nothing Then Page.Open(Site)
+        Page.Click("LeftMenu$SignIn$SignInImage")
+        Return Page.Post("LeftMenu$SignIn$Username", Name, "LeftMenu$SignIn$Login", "Login")
+    End Function
+
+    ''' <summary>A key for the licensee that SeltaRel's web.config names, and its Account proxy.</summary>
+    Public Shared Function Service(ByRef Key As String) As Account
+        Dim Logon As New Logon With {.Url = "http://127.0.0.1:8082/SSF/Logon.asmx"}
+        Key = Logon.Logon("SeltaRel", "SeltaRelPassword")
+        Return New Account With {.Url = "http://127.0.0.1:8082/SSF/Account.asmx"}
+    End Function
+
+    ''' <summary>The FavID or CatID that the page shows for the named favorite or folder.</summary>
+    Public Shared Function IdOf(ByVal Page As String, ByVal Name As String) As String
+        Dim Favorite As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(Page, "_FavAnchor_(\d+)""[^>]*>" & Name & "<")
+        If Favorite.Success Then Return Favorite.Groups(1).Value
+        Return Text.RegularExpressions.Regex.Match(Page, "CatSpan(\d+)"">" & Name & "<").Groups(1).Value
+    End Function
+
+    <Fact>
+    Public Sub SignInShowsTheUsersFavoritesAndRefusesEmptyAndBadNames()
+        Dim Page As New Browser
+        Page.Open(Site)
+        Assert.DoesNotContain("LeftMenu$SignIn$Username", Page.Page)
+        Assert.Contains("LeftMenu$SignIn$Username", Page.Click("LeftMenu$SignIn$SignInImage"))
+        For Each Refused As String In {"", "BadUser"}
+            Page.Post("LeftMenu$SignIn$Username", Refused, "LeftMenu$SignIn$Login", "Login")
+            Assert.Contains("LeftMenu$SignIn$Username", Page.Page)
+            Assert.Null(Page.Cookies.GetCookies(Page.Address)("LogonUser"))
+        Next
+
+        Dim Key As String = Nothing, Name As String = NewName()
+        Dim Account As Account = Service(Key)
+        Account.AddUser(Key, Name)
+        Account.AddFavorite(Key, Name, "Held before", "http://example.com/held", Account.AddCategory(Key, Name, 0, "Kept"))
+        Page.Post("LeftMenu$SignIn$Username", Name, "LeftMenu$SignIn$Login", "Login")
+        Assert.Equal(Name, Page.Cookies.GetCookies(Page.Address)("LogonUser").Value)
+        Assert.DoesNotContain("LeftMenu$SignIn$Username", Page.Page)
+        Assert.Contains("LeftMenu$SignIn$SignOut", Page.Page)
+        Assert.Contains(Name & "'s Favorites", Page.Page)
+        Assert.Contains(">Kept<", Page.Page)
+        Assert.Contains(">Held before<", Page.Page)
+
+        Dim Newcomer As String = NewName()
+        Assert.Contains(Newcomer & "'s Favorites", SignIn(New Browser, Newcomer))
+        Assert.Contains("<Category><CatID>0</CatID>", Account.GetFavorites(Key, Newcomer))
+    End Sub
+
+    <Fact>
+    Public Sub SignOutDropsTheListAndTurnsReadOnly()
+        Dim Page As New Browser, Name As String = NewName()
+        SignIn(Page, Name)
+        Page.PostBack(Control, "OrganizeFavorites")
+        Assert.Contains("Show Favorites", Page.Page)
+        Page.Click("LeftMenu$SignIn$SignOut")
+        Assert.Contains("LeftMenu$SignIn$SignInImage", Page.Page)
+        Assert.DoesNotContain("LeftMenu$SignIn$SignOut", Page.Page)
+        Assert.DoesNotContain("Favorites</span>", Page.Page)
+        Assert.DoesNotContain(Name, Page.Page)
+        Assert.Contains("Organize Favorites", Page.Open(Site))
+    End Sub
+
+    <Fact>
+    Public Sub AddToFavoritesAddsThePageOnceAndWaitsForTheSignIn()
+        Dim Page As New Browser
+        Page.Open(Site)
+        Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
+        Assert.Contains("You must first log in before a favorite can be added.", Page.Page)
+        Assert.Contains("LeftMenu$SignIn$Username", Page.Page)
+        Page.Post("LeftMenu$SignIn$Username", NewName(), "LeftMenu$SignIn$Login", "Login")
+        Assert.Contains(">SeltaRel Home<", Page.Page)
+        Assert.Contains("href=""" & Site & """", Page.Page)
+
+        Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
+        Assert.Contains("There is already a favorite with that name in this category.", Page.Page)
+    End Sub
+
+    <Fact>
+    Public Sub OrganizeAndShowFavoritesSwitchEditMode()
+        Dim Page As New Browser
+        Page.Open(Site)
+        Page.PostBack(Control, "OrganizeFavorites")
+        Assert.Contains("You must first log in before you can organize your favorites.", Page.Page)
+        Page.Post("LeftMenu$SignIn$Username", NewName(), "LeftMenu$SignIn$Login", "Login")
+        Assert.Contains("Show Favorites", Page.Page)
+        Assert.Contains("addfolder.gif", Page.Page)
+        Assert.Contains("StartRenameCat(", Page.Page)
+
+        Page.PostBack(Control, "ShowFavorites")
+        Assert.Contains("Organize Favorites", Page.Page)
+        Assert.DoesNotContain("addfolder.gif", Page.Page)
+    End Sub
+
+    <Fact>
+    Public Sub FlipCatCollapsesAndExpandsAFolder()
+        Dim Page As New Browser, Name As String = NewName(), Key As String = Nothing
+        Dim Account As Account = Service(Key)
+        Account.AddUser(Key, Name)
+        Account.AddFavorite(Key, Name, "Inside", "http://example.com/inside", Account.AddCategory(Key, Name, 0, "Box"))
+        SignIn(Page, Name)
+        Dim Box As String = IdOf(Page.Page, "Box")
+        Page.PostBack(Control, "FlipCat&" & Box)
+        Assert.DoesNotContain(">Inside<", Page.Page)
+        Assert.Equal("False", Page.Cookies.GetCookies(Page.Address)(Control & "_FavoritesServerControl__CatExpanded_" & Box).Value)
+        Assert.DoesNotContain(">Inside<", Page.Open(Site))
+        Page.PostBack(Control, "FlipCat&" & Box)
+        Assert.Contains(">Inside<", Page.Page)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFavoriteAndDeleteCategoryRemoveThem()
+        Dim Page As New Browser, Name As String = NewName(), Key As String = Nothing
+        Dim Account As Account = Service(Key)
+        Account.AddUser(Key, Name)
+        Dim Box As Integer = Account.AddCategory(Key, Name, 0, "Box")
+        Account.AddFavorite(Key, Name, "Inside", "http://example.com/inside", Box)
+        Account.AddFavorite(Key, Name, "Loose", "http://example.com/loose", 0)
+        SignIn(Page, Name)
+        Page.PostBack(Control, "OrganizeFavorites")
+        Page.PostBack(Control, "DeleteFavorite&" & IdOf(Page.Page, "Loose"))
+        Assert.DoesNotContain(">Loose<", Page.Page)
+        Assert.Contains(">Inside<", Page.Page)
+        Page.PostBack(Control, "DeleteCategory&" & Box)
+        Assert.DoesNotContain(">Box<", Page.Page)
+        Assert.DoesNotContain(">Inside<", Page.Page)
+        Assert.DoesNotContain("Inside", Account.GetFavorites(Key, Name))
+    End Sub
+End Class
