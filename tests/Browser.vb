@@ -52,6 +52,8 @@ Public Class Browser
     Private Function Send(ByVal Url As Uri, ByVal Body As String) As String
         Dim Request As HttpWebRequest = CType(WebRequest.Create(Url), HttpWebRequest)
         Request.CookieContainer = Cookies
+        ' As a current browser, so that the validators render their client script.
+        Request.UserAgent = "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36"
         Request.Timeout = 120000
         If Body IsNot Nothing Then
             Request.Method = "POST"

@@ -3,6 +3,7 @@ Imports SSFFavorites
 
 Public Class _Default
     Inherits System.Web.UI.Page
+    Protected WithEvents LeftMenu As SeltaRelSignInBanner
 
 #Region " Web Form Designer Generated Code "
 
@@ -23,9 +24,9 @@ Public Class _Default
         'Put user code to initialize the page here
     End Sub
 
-    Private Sub LeftMenu_LogonCompleted(ByVal Username As String)
+    Private Sub LeftMenu_LogonCompleted(ByVal Username As String) Handles LeftMenu.LogonCompleted
     End Sub
 
-    Private Sub LeftMenu_LogoffCompleted()
+    Private Sub LeftMenu_LogoffCompleted() Handles LeftMenu.LogoffCompleted
     End Sub
 End Class

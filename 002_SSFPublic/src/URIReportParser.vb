@@ -11,7 +11,7 @@ Public Class URIReportParser
 
     ''' <summary>
     ''' Parses Input as XML, reads StartDate and EndDate under FavoritesReport, then walks every
-    ''' FavoriteStats node and reads FavURI, TotalUsers and NewUsers into a new record on each pass.
+    ''' FavoriteStats node and reads FavURI, TotalUsers and NewUsers into a new record kept in URIRecords.
     ''' Malformed XML makes LoadXml throw, and CDate and CLng throw on text they cannot convert.
     ''' </summary>
     Sub Load(ByVal Input As String)
@@ -21,16 +21,21 @@ Public Class URIReportParser
 
         Doc.LoadXml(Input)
 
-        StartDate = CDate(Doc.DocumentElement.SelectSingleNode("FavoritesReport/StartDate").Value)
-        EndDate = CDate(Doc.DocumentElement.SelectSingleNode("FavoritesReport/EndDate").Value)
+        StartDate = CDate(Doc.DocumentElement.SelectSingleNode("FavoritesReport/StartDate").InnerText)
+        EndDate = CDate(Doc.DocumentElement.SelectSingleNode("FavoritesReport/EndDate").InnerText)
 
         Dim Nodes As Xml.XmlNodeList = Doc.DocumentElement.SelectNodes("FavoritesReport/FavoriteStats")
         For Each Node In Nodes
             NewRecord = New URIReportRecord
-            NewRecord.URI = Node.SelectSingleNode("FavURI").Value
-            NewRecord.TotalUsers = CLng(Node.SelectSingleNode("TotalUsers").Value)
-            NewRecord.NewUsers = CLng(Node.SelectSingleNode("NewUsers").Value)
-
+            NewRecord.URI = Node.SelectSingleNode("FavURI").InnerText
+            NewRecord.TotalUsers = CLng(Node.SelectSingleNode("TotalUsers").InnerText)
+            NewRecord.NewUsers = CLng(Node.SelectSingleNode("NewUsers").InnerText)
+            If URIRecords Is Nothing Then
+                ReDim URIRecords(0)
+            Else
+                ReDim Preserve URIRecords(URIRecords.Length)
+            End If
+            URIRecords(URIRecords.Length - 1) = NewRecord
         Next
     End Sub
 End Class

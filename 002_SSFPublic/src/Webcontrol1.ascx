@@ -1,0 +1,2 @@
+<%@ Control Inherits="SSFPublic.SeltaRelFooter" %>
+<p>SeltaRel licensees</p>
