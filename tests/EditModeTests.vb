@@ -1,8 +1,8 @@
 Imports FavoritesServerControl.com.seltarel.www1
 
 ''' <summary>
-''' Edit mode of the favorites control on the SeltaRel page: each test posts the fields that the
-''' control's client script posts.
+''' A signed-in user's folders and favorites on the SeltaRel page, in edit mode: the tests of the
+''' client script's actions post the fields that the script posts.
 ''' </summary>
 Public Class EditModeTests
     Private ReadOnly Page As New Browser
@@ -86,5 +86,28 @@ Public Class EditModeTests
         Assert.NotNull(Tree.SelectSingleNode("/Category/Favorite[FavName='Inside' and FavID!='" & Inside & "']"))
         Assert.NotNull(Tree.SelectSingleNode("/Category/Category/Favorite[FavID='" & Inside & "']"))
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Page.Page, ">Inside<").Count)
+    End Sub
+
+    <Fact>
+    Public Sub FlipCatCollapsesAndExpandsAFolder()
+        Page.PostBack(SeltaRelTests.Control, "FlipCat&" & Box)
+        Assert.DoesNotContain(">Inside<", Page.Page)
+        Assert.Equal("False", Page.Cookies.GetCookies(Page.Address)(SeltaRelTests.Control & "_FavoritesServerControl__CatExpanded_" & Box).Value)
+        Assert.DoesNotContain(">Inside<", Page.Open(SeltaRelTests.Site))
+        Page.PostBack(SeltaRelTests.Control, "FlipCat&" & Box)
+        Assert.Contains(">Inside<", Page.Page)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFavoriteAndDeleteCategoryRemoveThem()
+        Account.AddFavorite(Key, Name, "Loose", "http://example.com/loose", 0)
+        Page.Open(SeltaRelTests.Site)
+        Page.PostBack(SeltaRelTests.Control, "DeleteFavorite&" & SeltaRelTests.IdOf(Page.Page, "Loose"))
+        Assert.DoesNotContain(">Loose<", Page.Page)
+        Assert.Contains(">Inside<", Page.Page)
+        Page.PostBack(SeltaRelTests.Control, "DeleteCategory&" & Box)
+        Assert.DoesNotContain(">Box<", Page.Page)
+        Assert.DoesNotContain(">Inside<", Page.Page)
+        Assert.DoesNotContain("Inside", Account.GetFavorites(Key, Name))
     End Sub
 End Class

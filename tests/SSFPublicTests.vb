@@ -56,20 +56,14 @@ Public Class SSFPublicTests
         Assert.Equal("The licensee name " & Name & " is already licensed or requested.", Text("SubmitErrorText"))
     End Sub
 
-    <Fact>
-    Public Sub RenewSubmitsTheRequestAfterTheLogOn()
-        LogOnFor("Renew.aspx")
-        Assert.Equal(Site & "Renew.aspx", Page.Address.ToString())
-        Page.Post("Button1", "Renew")
-        Assert.Contains("<span id=""ErrorDescription"" style=""color:Green;"">Your request to have your license renewed has been submitted.", Page.Page)
-    End Sub
-
-    <Fact>
-    Public Sub ReinstateSubmitsTheRequestAfterTheLogOn()
-        LogOnFor("Reinstate.aspx")
-        Assert.Equal(Site & "Reinstate.aspx", Page.Address.ToString())
-        Page.Post("Button1", "Reinstate")
-        Assert.Contains("<span id=""ErrorDescription"" style=""color:Green;"">Your request to be reinstated has been submitted.", Page.Page)
+    <Theory>
+    <InlineData("Renew", "Your request to have your license renewed has been submitted.")>
+    <InlineData("Reinstate", "Your request to be reinstated has been submitted.")>
+    Public Sub RenewAndReinstateSubmitTheRequestAfterTheLogOn(ByVal Request As String, ByVal Confirmation As String)
+        LogOnFor(Request & ".aspx")
+        Assert.Equal(Site & Request & ".aspx", Page.Address.ToString())
+        Page.Post("Button1", Request)
+        Assert.Contains("<span id=""ErrorDescription"" style=""color:Green;"">" & Confirmation, Page.Page)
     End Sub
 
     <Fact>

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports FavoritesServerControl.com.seltarel.www
 Imports FavoritesServerControl.com.seltarel.www1
 
@@ -107,40 +106,5 @@ Public Class SeltaRelTests
         Page.PostBack(Control, "ShowFavorites")
         Assert.Contains("Organize Favorites", Page.Page)
         Assert.DoesNotContain("addfolder.gif", Page.Page)
-    End Sub
-
-    <Fact>
-    Public Sub FlipCatCollapsesAndExpandsAFolder()
-        Dim Page As New Browser, Name As String = NewName(), Key As String = Nothing
-        Dim Account As Account = Service(Key)
-        Account.AddUser(Key, Name)
-        Account.AddFavorite(Key, Name, "Inside", "http://example.com/inside", Account.AddCategory(Key, Name, 0, "Box"))
-        SignIn(Page, Name)
-        Dim Box As String = IdOf(Page.Page, "Box")
-        Page.PostBack(Control, "FlipCat&" & Box)
-        Assert.DoesNotContain(">Inside<", Page.Page)
-        Assert.Equal("False", Page.Cookies.GetCookies(Page.Address)(Control & "_FavoritesServerControl__CatExpanded_" & Box).Value)
-        Assert.DoesNotContain(">Inside<", Page.Open(Site))
-        Page.PostBack(Control, "FlipCat&" & Box)
-        Assert.Contains(">Inside<", Page.Page)
-    End Sub
-
-    <Fact>
-    Public Sub DeleteFavoriteAndDeleteCategoryRemoveThem()
-        Dim Page As New Browser, Name As String = NewName(), Key As String = Nothing
-        Dim Account As Account = Service(Key)
-        Account.AddUser(Key, Name)
-        Dim Box As Integer = Account.AddCategory(Key, Name, 0, "Box")
-        Account.AddFavorite(Key, Name, "Inside", "http://example.com/inside", Box)
-        Account.AddFavorite(Key, Name, "Loose", "http://example.com/loose", 0)
-        SignIn(Page, Name)
-        Page.PostBack(Control, "OrganizeFavorites")
-        Page.PostBack(Control, "DeleteFavorite&" & IdOf(Page.Page, "Loose"))
-        Assert.DoesNotContain(">Loose<", Page.Page)
-        Assert.Contains(">Inside<", Page.Page)
-        Page.PostBack(Control, "DeleteCategory&" & Box)
-        Assert.DoesNotContain(">Box<", Page.Page)
-        Assert.DoesNotContain(">Inside<", Page.Page)
-        Assert.DoesNotContain("Inside", Account.GetFavorites(Key, Name))
     End Sub
 End Class

@@ -1,6 +1,5 @@
 ' Stand-in for the favorites service: Account, each licensee's users with their folders and
 ' favorites. Every call is counted by operation and day for Report.
-Imports System.Collections.Generic
 Imports System.IO
 Imports System.Runtime.CompilerServices
 

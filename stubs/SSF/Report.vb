@@ -1,7 +1,6 @@
 ' Stand-in for the favorites service: Report, a licensee's weekly figures, Sunday to Saturday,
 ' worked out from what Account recorded. Users and favorites count while added before the week's
 ' end and not deleted by then.
-Imports System.Collections.Generic
 Imports System.IO
 
 <WebService(Namespace:="http://www.seltarel.com/ssf/2001/11/wsdl/"), _

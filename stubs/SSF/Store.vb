@@ -1,6 +1,5 @@
 ' Stand-in for the favorites service: what it holds, in memory for as long as it runs, and the
 ' faults it answers with. Every service locks Store.Licensees while it works.
-Imports System.Collections.Generic
 Imports System.Configuration
 
 Public Class Folder
