@@ -48,7 +48,8 @@ Public Class NewLicense
         If Err.Number <> 0 Then
             SubmitErrorText.Text = Err.Description
         Else
-            Response.Redirect("LicenseRequestCreated.aspx")
+            'Without ending the response: under On Error Resume Next its thread abort stays pending on Mono
+            Response.Redirect("LicenseRequestCreated.aspx", False)
         End If
     End Sub
 

@@ -45,6 +45,7 @@ Public Class Logon
         Session("FavoritesKey") = ReturnedKey
         Dim NavigateUrl As String = CType(Session("LogonReturnPage"), String)
         Session.Remove("LogonReturnPage")
-        Response.Redirect(NavigateUrl)
+        'Without ending the response: under On Error Resume Next its thread abort stays pending on Mono
+        Response.Redirect(NavigateUrl, False)
     End Sub
 End Class
