@@ -1,1 +1,2 @@
+<%-- Stand-in for the favorites service: the Logon service, its code in Logon.vb. --%>
 <%@ WebService Class="SSF.Logon" %>
