@@ -5,29 +5,31 @@
 // The FavID of the favorite being dragged; false while none is.
 var gsInFavCtrlDrag = false;
 
+// Puts the command, its fields (name, value, ...) and the field named after the control into the
+// inputHolder span, and returns the span.
+function PutCommand(controlId, command, fields) {
+    var html = '<input type="hidden" name="FavoritesServerControlCommand" value="' + command + '">';
+    for (var i = 0; i < fields.length; i += 2)
+        html += '<input type="hidden" name="' + fields[i] + '" value="' + fields[i + 1] + '">';
+    var holder = document.getElementById('inputHolder');
+    holder.innerHTML = html + '<input type="hidden" name="' + controlId + '">';
+    return holder;
+}
+
 function StartNewCat(spanId, catId, controlId) {
-    document.getElementById('inputHolder').innerHTML =
-        '<input type="hidden" name="FavoritesServerControlCommand" value="AddCategory">' +
-        '<input type="hidden" name="ParentID" value="' + catId + '">' +
-        '<input type="hidden" name="' + controlId + '">';
+    PutCommand(controlId, 'AddCategory', ['ParentID', catId]);
     document.getElementById(spanId).innerHTML =
         'Folder name: <input name="NewFavoritesCategoryName"> <input type="submit" value="OK">';
 }
 
 function StartNewFavorite(spanId, catId, controlId) {
-    document.getElementById('inputHolder').innerHTML =
-        '<input type="hidden" name="FavoritesServerControlCommand" value="AddFavorite">' +
-        '<input type="hidden" name="ParentID" value="' + catId + '">' +
-        '<input type="hidden" name="' + controlId + '">';
+    PutCommand(controlId, 'AddFavorite', ['ParentID', catId]);
     document.getElementById(spanId).innerHTML =
         'Name: <input name="FriendlyName"> Address: <input name="FavoritesNewURI" value="http://"> <input type="submit" value="OK">';
 }
 
 function StartRenameCat(spanId, controlId, catId) {
-    document.getElementById('inputHolder').innerHTML =
-        '<input type="hidden" name="FavoritesServerControlCommand" value="RenameCategory">' +
-        '<input type="hidden" name="CategoryID" value="' + catId + '">' +
-        '<input type="hidden" name="' + controlId + '">';
+    PutCommand(controlId, 'RenameCategory', ['CategoryID', catId]);
     var span = document.getElementById(spanId);
     var name = span.textContent;
     span.innerHTML = '<input name="NewCategoryName"> <input type="submit" value="OK">';
@@ -35,10 +37,7 @@ function StartRenameCat(spanId, controlId, catId) {
 }
 
 function StartRename(anchorId, controlId, favId) {
-    document.getElementById('inputHolder').innerHTML =
-        '<input type="hidden" name="FavoritesServerControlCommand" value="RenameFavorite">' +
-        '<input type="hidden" name="FavoriteID" value="' + favId + '">' +
-        '<input type="hidden" name="' + controlId + '">';
+    PutCommand(controlId, 'RenameFavorite', ['FavoriteID', favId]);
     var anchor = document.getElementById(anchorId);
     var span = document.createElement('span');
     span.innerHTML = '<input name="NewFavoriteName"> <input type="submit" value="OK">';
@@ -68,14 +67,9 @@ function HandleDrop(controlId) {
     var e = window.event;
     e.preventDefault();
     if (!gsInFavCtrlDrag) return;
-    var holder = document.getElementById('inputHolder');
-    holder.innerHTML =
-        '<input type="hidden" name="FavoritesServerControlCommand" value="' + (e.ctrlKey ? 'CopyFavorite' : 'MoveFavorite') + '">' +
-        '<input type="hidden" name="FavID" value="' + parseInt(gsInFavCtrlDrag, 10) + '">' +
-        '<input type="hidden" name="CatID" value="' + parseInt(e.target.getAttribute('CatID'), 10) + '">' +
-        '<input type="hidden" name="' + controlId + '">';
+    var form = PutCommand(controlId, e.ctrlKey ? 'CopyFavorite' : 'MoveFavorite',
+        ['FavID', parseInt(gsInFavCtrlDrag, 10), 'CatID', parseInt(e.target.getAttribute('CatID'), 10)]);
     gsInFavCtrlDrag = false;
-    var form = holder;
     while (form.tagName != 'FORM') form = form.parentNode;
     form.submit();
 }
