@@ -1,6 +1,5 @@
 ' Stand-in for the favorites service: Account, each licensee's users with their folders and
 ' favorites. Every call is counted by operation and day for Report.
-Imports System.IO
 Imports System.Runtime.CompilerServices
 
 <WebService(Namespace:="http://www.seltarel.com/ssf/2001/11/wsdl/"), _
@@ -33,11 +32,8 @@ Public Class Account
     <WebMethod(), SoapRpcMethod("http://www.seltarel.com/ssf/2001/11/action/Account.GetFavorites", RequestNamespace:="http://www.seltarel.com/ssf/2001/11/message/", ResponseNamespace:="http://www.seltarel.com/ssf/2001/11/message/")> _
     Public Function GetFavorites(ByVal key As String, ByVal Username As String) As <System.Xml.Serialization.SoapElement("Result")> String
         SyncLock Store.Licensees
-            Dim Text As New StringWriter
-            Using Writer As XmlWriter = XmlWriter.Create(Text, New XmlWriterSettings With {.OmitXmlDeclaration = True})
-                WriteFolder(Writer, Open(key, Username).Root)
-            End Using
-            Return Text.ToString()
+            Dim Root As Folder = Open(key, Username).Root
+            Return XmlText(Sub(Writer) WriteFolder(Writer, Root))
         End SyncLock
     End Function
 

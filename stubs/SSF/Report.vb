@@ -1,7 +1,6 @@
 ' Stand-in for the favorites service: Report, a licensee's weekly figures, Sunday to Saturday,
 ' worked out from what Account recorded. Users and favorites count while added before the week's
 ' end and not deleted by then.
-Imports System.IO
 
 <WebService(Namespace:="http://www.seltarel.com/ssf/2001/11/wsdl/"), _
  WebServiceBinding(Name:="ReportSoapBinding", [Namespace]:="http://www.seltarel.com/ssf/2001/11/wsdl/"), _
@@ -21,33 +20,32 @@ Public Class Report
                     Favorites += Known.FavoriteLog.FindAll(Function(f) Held(f.Added, f.Deleted, Last)).Count
                 End If
             Next
-            Dim Text As New StringWriter
-            Using Writer As XmlWriter = XmlWriter.Create(Text, New XmlWriterSettings With {.OmitXmlDeclaration = True})
-                Writer.WriteStartElement("UsageReport")
-                Writer.WriteStartElement("WeeklyStats")
-                Writer.WriteElementString("WeekStarting", IsoDate(First))
-                Writer.WriteElementString("TotalUsers", CStr(Users))
-                Writer.WriteElementString("NewUsers", CStr(Licensee.UserLog.FindAll(Function(u) u.Added >= First AndAlso u.Added < Last).Count))
-                Writer.WriteElementString("DeletedUsers", CStr(Licensee.UserLog.FindAll(Function(u) u.Deleted >= First AndAlso u.Deleted < Last).Count))
-                Writer.WriteElementString("AvgFavorites", If(Users = 0, 0, Math.Round(Favorites / Users, 2)).ToString(Globalization.CultureInfo.InvariantCulture))
-                Writer.WriteEndElement()
-                For Offset As Integer = 0 To 6
-                    Dim Today As String = IsoDate(First.AddDays(Offset))
-                    Writer.WriteStartElement("DailyStats")
-                    Writer.WriteElementString("Day", Today)
-                    For Each Entry As KeyValuePair(Of String, Integer) In Licensee.Calls
-                        If Entry.Key.StartsWith(Today & " ") Then
-                            Writer.WriteStartElement("CallStats")
-                            Writer.WriteElementString("Method", Entry.Key.Substring(Today.Length + 1))
-                            Writer.WriteElementString("Calls", CStr(Entry.Value))
-                            Writer.WriteEndElement()
-                        End If
+            Return XmlText(
+                Sub(Writer)
+                    Writer.WriteStartElement("UsageReport")
+                    Writer.WriteStartElement("WeeklyStats")
+                    Writer.WriteElementString("WeekStarting", IsoDate(First))
+                    Writer.WriteElementString("TotalUsers", CStr(Users))
+                    Writer.WriteElementString("NewUsers", CStr(Licensee.UserLog.FindAll(Function(u) u.Added >= First AndAlso u.Added < Last).Count))
+                    Writer.WriteElementString("DeletedUsers", CStr(Licensee.UserLog.FindAll(Function(u) u.Deleted >= First AndAlso u.Deleted < Last).Count))
+                    Writer.WriteElementString("AvgFavorites", If(Users = 0, 0, Math.Round(Favorites / Users, 2)).ToString(Globalization.CultureInfo.InvariantCulture))
+                    Writer.WriteEndElement()
+                    For Offset As Integer = 0 To 6
+                        Dim Today As String = IsoDate(First.AddDays(Offset))
+                        Writer.WriteStartElement("DailyStats")
+                        Writer.WriteElementString("Day", Today)
+                        For Each Entry As KeyValuePair(Of String, Integer) In Licensee.Calls
+                            If Entry.Key.StartsWith(Today & " ") Then
+                                Writer.WriteStartElement("CallStats")
+                                Writer.WriteElementString("Method", Entry.Key.Substring(Today.Length + 1))
+                                Writer.WriteElementString("Calls", CStr(Entry.Value))
+                                Writer.WriteEndElement()
+                            End If
+                        Next
+                        Writer.WriteEndElement()
                     Next
                     Writer.WriteEndElement()
-                Next
-                Writer.WriteEndElement()
-            End Using
-            Return Text.ToString()
+                End Sub)
         End SyncLock
     End Function
 
@@ -72,23 +70,22 @@ Public Class Report
                     End If
                 Next
             Next
-            Dim Text As New StringWriter
-            Using Writer As XmlWriter = XmlWriter.Create(Text, New XmlWriterSettings With {.OmitXmlDeclaration = True})
-                Writer.WriteStartElement("URIReport")
-                Writer.WriteStartElement("FavoritesReport")
-                Writer.WriteElementString("StartDate", IsoDate(First))
-                Writer.WriteElementString("EndDate", IsoDate(First.AddDays(6)))
-                For Each Address As String In Holders.Keys
-                    Writer.WriteStartElement("FavoriteStats")
-                    Writer.WriteElementString("FavURI", Address)
-                    Writer.WriteElementString("TotalUsers", CStr(Holders(Address).Count))
-                    Writer.WriteElementString("NewUsers", CStr(Adders(Address).Count))
+            Return XmlText(
+                Sub(Writer)
+                    Writer.WriteStartElement("URIReport")
+                    Writer.WriteStartElement("FavoritesReport")
+                    Writer.WriteElementString("StartDate", IsoDate(First))
+                    Writer.WriteElementString("EndDate", IsoDate(First.AddDays(6)))
+                    For Each Address As String In Holders.Keys
+                        Writer.WriteStartElement("FavoriteStats")
+                        Writer.WriteElementString("FavURI", Address)
+                        Writer.WriteElementString("TotalUsers", CStr(Holders(Address).Count))
+                        Writer.WriteElementString("NewUsers", CStr(Adders(Address).Count))
+                        Writer.WriteEndElement()
+                    Next
                     Writer.WriteEndElement()
-                Next
-                Writer.WriteEndElement()
-                Writer.WriteEndElement()
-            End Using
-            Return Text.ToString()
+                    Writer.WriteEndElement()
+                End Sub)
         End SyncLock
     End Function
 

@@ -1,6 +1,7 @@
 ' Stand-in for the favorites service: what it holds, in memory for as long as it runs, and the
 ' faults it answers with. Every service locks Store.Licensees while it works.
 Imports System.Configuration
+Imports System.IO
 
 Public Class Folder
     Public ID As Integer
@@ -75,6 +76,15 @@ Public Module Store
         Dim Detail As XmlNode = New XmlDocument().CreateNode(XmlNodeType.Element, SoapException.DetailElementName.Name, SoapException.DetailElementName.Namespace)
         Detail.InnerText = CStr(Code)
         Return New SoapException(Message, SoapException.ClientFaultCode, "", Detail)
+    End Function
+
+    ''' <summary>What Write writes, as XML text without a declaration.</summary>
+    Public Function XmlText(ByVal Write As Action(Of XmlWriter)) As String
+        Dim Text As New StringWriter
+        Using Writer As XmlWriter = XmlWriter.Create(Text, New XmlWriterSettings With {.OmitXmlDeclaration = True})
+            Write(Writer)
+        End Using
+        Return Text.ToString()
     End Function
 
     ''' <summary>The Sunday that begins the week holding Day.</summary>
