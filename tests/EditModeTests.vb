@@ -6,7 +6,7 @@ Imports FavoritesServerControl.com.seltarel.www1
 ''' </summary>
 Public Class EditModeTests
     Private ReadOnly Page As New Browser
-    Private ReadOnly Name As String = SeltaRelTests.NewName()
+    Private ReadOnly Name As String = SeltaRelTests.NewUser()
     Private ReadOnly Account As Account
     Private ReadOnly Key As String
     Private ReadOnly Box As Integer

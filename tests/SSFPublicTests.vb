@@ -69,7 +69,7 @@ Public Class SSFPublicTests
     <Fact>
     Public Sub UsageReportShowsTheWeekAndEachDaysCalls()
         Dim Activity As New Browser
-        SeltaRelTests.SignIn(Activity, SeltaRelTests.NewName())
+        SeltaRelTests.SignIn(Activity, SeltaRelTests.NewUser())
         LogOnFor("UsageReport.aspx")
         PickToday()
         Assert.Equal("Service Usage Data for the Week Beginning " & CStr(Today.AddDays(-Today.DayOfWeek)), Text("WeekStarting"))
@@ -89,7 +89,7 @@ Public Class SSFPublicTests
     <Fact>
     Public Sub URIReportCountsTheUsersOfEachAddress()
         Dim Activity As New Browser, Address As String = "http://example.com/" & SeltaRelTests.NewName()
-        For Each User As String In {SeltaRelTests.NewName(), SeltaRelTests.NewName()}
+        For Each User As String In {SeltaRelTests.NewUser(), SeltaRelTests.NewUser("Bob")}
             Activity = New Browser
             SeltaRelTests.SignIn(Activity, User)
             Activity.PostBack(SeltaRelTests.Control, "AddToFavorites&Shared&" & Address)

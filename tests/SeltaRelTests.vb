@@ -1,3 +1,4 @@
+Imports System.Web.Services.Protocols
 Imports FavoritesServerControl.com.seltarel.www
 Imports FavoritesServerControl.com.seltarel.www1
 
@@ -13,11 +14,26 @@ Public Class SeltaRelTests
         Return "User" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
 
+    ''' <summary>A user of SeltaRel's web.config, Alice or Bob, whom the favorites service no longer holds.</summary>
+    Public Shared Function NewUser(Optional ByVal Name As String = "Alice") As String
+        Dim Key As String = Nothing
+        Try
+            Service(Key).DeleteUser(Key, Name)
+        Catch Unknown As SoapException
+        End Try
+        Return Name
+    End Function
+
+    ''' <summary>Posts the sign-in fields with Name and Password, by default Name's own: Name & "Password".</summary>
+    Public Shared Function LogIn(ByVal Page As Browser, ByVal Name As String, Optional ByVal Password As String = Nothing) As String
+        Return Page.Post("LeftMenu$SignIn$Username", Name, "LeftMenu$SignIn$Password", If(Password, Name & "Password"), "LeftMenu$SignIn$Login", "Login")
+    End Function
+
     ''' <summary>Opens the sign-in fields and logs Name in through the page's left menu.</summary>
     Public Shared Function SignIn(ByVal Page As Browser, ByVal Name As String) As String
         If Page.Page Is Nothing Then Page.Open(Site)
         Page.Click("LeftMenu$SignIn$SignInImage")
-        Return Page.Post("LeftMenu$SignIn$Username", Name, "LeftMenu$SignIn$Login", "Login")
+        Return LogIn(Page, Name)
     End Function
 
     ''' <summary>A key for the licensee that SeltaRel's web.config names, and its Account proxy.</summary>
@@ -35,37 +51,39 @@ Public Class SeltaRelTests
     End Function
 
     <Fact>
-    Public Sub SignInShowsTheUsersFavoritesAndRefusesEmptyAndBadNames()
+    Public Sub SignInShowsTheUsersFavoritesAndRefusesEmptyAndBadNamesAndWrongPasswords()
         Dim Page As New Browser
         Page.Open(Site)
         Assert.DoesNotContain("LeftMenu$SignIn$Username", Page.Page)
         Assert.Contains("LeftMenu$SignIn$Username", Page.Click("LeftMenu$SignIn$SignInImage"))
-        For Each Refused As String In {"", "BadUser"}
-            Page.Post("LeftMenu$SignIn$Username", Refused, "LeftMenu$SignIn$Login", "Login")
+        Dim Key As String = Nothing, Name As String = NewUser()
+        For Each Refused As String() In {({"", ""}), ({"BadUser", ""}), ({Name, ""}), ({Name, "BobPassword"})}
+            LogIn(Page, Refused(0), Refused(1))
             Assert.Contains("LeftMenu$SignIn$Username", Page.Page)
             Assert.Null(Page.Cookies.GetCookies(Page.Address)("LogonUser"))
         Next
 
-        Dim Key As String = Nothing, Name As String = NewName()
         Dim Account As Account = Service(Key)
         Account.AddUser(Key, Name)
         Account.AddFavorite(Key, Name, "Held before", "http://example.com/held", Account.AddCategory(Key, Name, 0, "Kept"))
-        Page.Post("LeftMenu$SignIn$Username", Name, "LeftMenu$SignIn$Login", "Login")
-        Assert.Equal(Name, Page.Cookies.GetCookies(Page.Address)("LogonUser").Value)
+        LogIn(Page, Name)
+        For Each Signed As String In {"LogonUser", "FavoritesServerControl_UserID"}
+            Assert.NotEqual(Name, Page.Cookies.GetCookies(Page.Address)(Signed).Value)
+        Next
         Assert.DoesNotContain("LeftMenu$SignIn$Username", Page.Page)
         Assert.Contains("LeftMenu$SignIn$SignOut", Page.Page)
         Assert.Contains(Name & "'s Favorites", Page.Page)
         Assert.Contains(">Kept<", Page.Page)
         Assert.Contains(">Held before<", Page.Page)
 
-        Dim Newcomer As String = NewName()
+        Dim Newcomer As String = NewUser("Bob")
         Assert.Contains(Newcomer & "'s Favorites", SignIn(New Browser, Newcomer))
         Assert.Contains("<Category><CatID>0</CatID>", Account.GetFavorites(Key, Newcomer))
     End Sub
 
     <Fact>
     Public Sub SignOutDropsTheListAndTurnsReadOnly()
-        Dim Page As New Browser, Name As String = NewName()
+        Dim Page As New Browser, Name As String = NewUser()
         SignIn(Page, Name)
         Page.PostBack(Control, "OrganizeFavorites")
         Assert.Contains("Show Favorites", Page.Page)
@@ -84,7 +102,7 @@ Public Class SeltaRelTests
         Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
         Assert.Contains("You must first log in before a favorite can be added.", Page.Page)
         Assert.Contains("LeftMenu$SignIn$Username", Page.Page)
-        Page.Post("LeftMenu$SignIn$Username", NewName(), "LeftMenu$SignIn$Login", "Login")
+        LogIn(Page, NewUser())
         Assert.Contains(">SeltaRel Home<", Page.Page)
         Assert.Contains("href=""" & Site & """", Page.Page)
 
@@ -98,7 +116,7 @@ Public Class SeltaRelTests
         Page.Open(Site)
         Page.PostBack(Control, "OrganizeFavorites")
         Assert.Contains("You must first log in before you can organize your favorites.", Page.Page)
-        Page.Post("LeftMenu$SignIn$Username", NewName(), "LeftMenu$SignIn$Login", "Login")
+        LogIn(Page, NewUser())
         Assert.Contains("Show Favorites", Page.Page)
         Assert.Contains("addfolder.gif", Page.Page)
         Assert.Contains("StartRenameCat(", Page.Page)

@@ -12,12 +12,16 @@ Public MustInherit Class SeltaRelSignInBanner
             If (Nothing Is Request.Cookies.Item("LogonUser")) Then
                 Return Nothing
             Else
-                Return Request.Cookies.Item("LogonUser").Value()
+                Try
+                    Return Security.FormsAuthentication.Decrypt(Request.Cookies.Item("LogonUser").Value()).Name
+                Catch notused As Exception
+                    Return Nothing
+                End Try
             End If
         End Get
         Set(ByVal Value As String)
             If (Not (Value Is Nothing) AndAlso Value <> String.Empty) Then
-                Dim theCookie As New HttpCookie("LogonUser", Value)
+                Dim theCookie As New HttpCookie("LogonUser", Security.FormsAuthentication.Encrypt(New Security.FormsAuthenticationTicket(Value, False, 30)))
                 theCookie.Path = String.Empty
                 Response.Cookies.Add(theCookie)
                 'Mono's host does not copy a response cookie into the request, so the getter reads it here
@@ -42,7 +46,7 @@ Public MustInherit Class SeltaRelSignInBanner
 
     End Sub
     Private Sub Login_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Login.Click
-        If Username.Text.Length > 0 And Not Username.Text = "BadUser" Then
+        If Username.Text.Length > 0 And Not Username.Text = "BadUser" AndAlso Security.FormsAuthentication.Authenticate(Username.Text, Password.Value) Then
             UserID = Username.Text
             SignInImage.Visible = False
             UsernameLabel.Visible = False

@@ -52,7 +52,7 @@ Public Class FavoritesServerControl
 	Public Property UserID() As String
 		Get
 			Try
-				UserID = Page.Request.Cookies("FavoritesServerControl_UserID").Value
+				UserID = System.Web.Security.FormsAuthentication.Decrypt(Page.Request.Cookies("FavoritesServerControl_UserID").Value).Name
 			Catch notused As Exception
 				UserID = Nothing
 			End Try
@@ -67,7 +67,7 @@ Public Class FavoritesServerControl
 				IsReadOnly = True
 				FavoritesListXML = Nothing
 			Else
-				SetCookie("FavoritesServerControl_UserID", NewID)
+				SetCookie("FavoritesServerControl_UserID", System.Web.Security.FormsAuthentication.Encrypt(New System.Web.Security.FormsAuthenticationTicket(NewID, False, 30)))
 				If ViewState(UniqueName("PendingAdd")) = True Then
 					AddFavorite(CType(ViewState(UniqueName("PendingAddTitle")), String), CType(ViewState(UniqueName("PendingAddUrl")), String), 0)
 					ViewState.Remove(UniqueName("PendingAdd"))
