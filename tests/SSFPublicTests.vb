@@ -102,11 +102,14 @@ Public Class SSFPublicTests
     End Sub
 
     <Fact>
-    Public Sub SignInBannerShowsAndHidesItsFields()
+    Public Sub SignInBannerShowsAndHidesItsFieldsAndRefusesWrongPasswords()
         Page.Open(Site & "Default.aspx")
         Assert.DoesNotContain("LeftMenu$Username", Page.Page)
         Assert.Contains("LeftMenu$Username", Page.Click("LeftMenu$SignInImage"))
-        Page.Post("LeftMenu$Username", "Someone", "LeftMenu$Login", "Login")
+        For Each Password As String In {"", "SeltaRelPassword"}
+            Assert.Contains("LeftMenu$Username", Page.Post("LeftMenu$Username", "SeltaRel", "LeftMenu$Password", Password & "Wrong", "LeftMenu$Login", "Login"))
+        Next
+        Page.Post("LeftMenu$Username", "SeltaRel", "LeftMenu$Password", "SeltaRelPassword", "LeftMenu$Login", "Login")
         Assert.DoesNotContain("LeftMenu$Username", Page.Page)
         Assert.Contains("LeftMenu$SignOut", Page.Page)
         Page.Click("LeftMenu$SignOut")
@@ -120,6 +123,8 @@ Public Class SSFPublicTests
         Parser.Load("<URIReport><FavoritesReport><StartDate>2026-12-13</StartDate><EndDate>2026-12-19</EndDate>" &
                     "<FavoriteStats><FavURI>http://example.com/</FavURI><TotalUsers>2</TotalUsers><NewUsers>1</NewUsers></FavoriteStats>" &
                     "</FavoritesReport></URIReport>")
+        Dim Records() As SSFPublic.URIReportRecord = CType(GetType(SSFPublic.URIReportParser).GetField("URIRecords", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Parser), SSFPublic.URIReportRecord())
+        Assert.Equal({"http://example.com/", "2", "1"}, {Records(0).URI, CStr(Records(0).TotalUsers), CStr(Records(0).NewUsers)})
         Assert.Throws(Of Xml.XmlException)(Sub() Parser.Load("<URIReport><FavoritesReport>"))
     End Sub
 End Class

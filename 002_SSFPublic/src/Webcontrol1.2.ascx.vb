@@ -56,6 +56,12 @@ Public MustInherit Class SeltaRelSignInBanner
     End Sub
 
     Private Sub Login_Click(sender As System.Object, e As System.EventArgs) Handles Login.Click
+        Try
+            Dim favoritesLogon As New SSFFavorites.Logon
+            favoritesLogon.Logon(Username.Text, Password.Value)
+        Catch notused As Exception
+            Exit Sub
+        End Try
         If Username.Text <> "BadUser" Then
             UserID = Username.Text
             SignInImage.Visible = False

@@ -44,6 +44,7 @@ Public Class Logon
         Session("LicensePassword") = Password.Value
         Session("FavoritesKey") = ReturnedKey
         Dim NavigateUrl As String = CType(Session("LogonReturnPage"), String)
+        If NavigateUrl Is Nothing Then NavigateUrl = "Default.aspx"
         Session.Remove("LogonReturnPage")
         'Without ending the response: under On Error Resume Next its thread abort stays pending on Mono
         Response.Redirect(NavigateUrl, False)
