@@ -96,7 +96,7 @@ Public Class SeltaRelTests
     End Sub
 
     <Fact>
-    Public Sub AddToFavoritesAddsThePageOnceAndWaitsForTheSignIn()
+    Public Sub AddToFavoritesAddsThePageWithItsWholeAddressOnceAndWaitsForTheSignIn()
         Dim Page As New Browser
         Page.Open(Site)
         Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
@@ -108,6 +108,12 @@ Public Class SeltaRelTests
 
         Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
         Assert.Contains("There is already a favorite with that name in this category.", Page.Page)
+
+        Dim Queried As String = Site & "?a=1&b=O'Brien"
+        Page.Open(Queried)
+        Dim Script As String = Text.RegularExpressions.Regex.Match(Web.HttpUtility.HtmlDecode(Page.Page), "'AddToFavorites&' \+ document\.title \+ '&((?:[^'\\]|\\.)*)'\)").Groups(1).Value
+        Page.PostBack(Control, "AddToFavorites&Queried&Page&" & Text.RegularExpressions.Regex.Unescape(Script))
+        Assert.Contains("href=""" & Queried & """>Queried Page<", Web.HttpUtility.HtmlDecode(Page.Page))
     End Sub
 
     <Fact>

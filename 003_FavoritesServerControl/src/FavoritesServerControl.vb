@@ -187,6 +187,7 @@ Public Class FavoritesServerControl
 
 		'Append the stacktrace in case this event is unexpected
 		MyLog.WriteEntry(Message & ":" & e.StackTrace, EventLogEntryType.Error)
+		MyLog.Dispose()
 	End Sub
 	Private Function FavoritesError(e As SoapException) As Integer
 		If e.Detail Is Nothing Then
@@ -244,6 +245,7 @@ Public Class FavoritesServerControl
 						FriendlyName = FriendlyName & " " & parms(CInt(i))
 					Next
 				End If
+				parms(parms.Length - 1) = HttpUtility.UrlDecode(parms(parms.Length - 1))
 				If UserID = Nothing Then
 					DisplayStatus = "You must first log in before a favorite can be added."
 					ViewState(UniqueName("PendingAdd")) = True
@@ -733,7 +735,8 @@ Public Class FavoritesServerControl
 
 		Try
 			'Add postback to trigger javascript in the client files to add me, i.e., document.title to the favorites list.
-			writer.AddAttribute(HtmlTextWriterAttribute.Href, "javascript:__doPostBack('" & Me.UniqueID & "', 'AddToFavorites&' + document.title + '&" & Page.Request.Url.AbsoluteUri & "')")
+			'The address is URL-encoded so that its own & do not split the arguments, then escaped for the script string.
+			writer.AddAttribute(HtmlTextWriterAttribute.Href, "javascript:__doPostBack('" & Me.UniqueID & "', 'AddToFavorites&' + document.title + '&" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Page.Request.Url.AbsoluteUri)) & "')")
 		Catch
 			'Must be a down-level client
 			writer.AddAttribute(HtmlTextWriterAttribute.Href, "http://msdn.microsoft.com")
