@@ -1,6 +1,6 @@
 <%@ Page Inherits="SSFPublic._Default" %>
-<%@ Register TagPrefix="ssf" TagName="SignInBanner" Src="Webcontrol1.2.ascx" %>
-<%@ Register TagPrefix="ssf" TagName="Footer" Src="Webcontrol1.ascx" %>
+<%@ Register TagPrefix="ssf" TagName="SignInBanner" Src="SignInBanner.ascx" %>
+<%@ Register TagPrefix="ssf" TagName="Footer" Src="Footer.ascx" %>
 <html>
 <head><title>Licensees</title></head>
 <body>
