@@ -319,14 +319,13 @@ Public Class FavoritesServerControl
 					ClearLicenseKey()
 					AddUser = AddUser()
 				Case Else
-					ReportError(CType(ex, Exception))
+					ReportError(ex)
 			End Select
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
 	End Function
 	Private Function InitKeyAndProxy() As Boolean
-		Dim ErrorStatus As Boolean = False
 		If GetLicenseKey() Then
 			If AccountProxy Is Nothing Then
 				If InitProxy() Then
@@ -360,7 +359,7 @@ Public Class FavoritesServerControl
 						Return GetFavorites()
 					End If
 				Case Else
-					ReportError(CType(ex, Exception))
+					ReportError(ex)
 			End Select
 		Catch ex As Exception
 			ReportError(ex)
@@ -390,7 +389,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "Could not delete one of the Favorites."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -418,7 +417,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "Could not delete the Category."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -459,7 +458,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The favorite could not be added due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -493,7 +492,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The favorite could not created due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -527,7 +526,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The favorite could not moved due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -563,7 +562,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The category could not be added due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -599,7 +598,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The category could not be renamed due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -636,7 +635,7 @@ Public Class FavoritesServerControl
 					DisplayStatus = "The favorite could not be renamed due to a failure on the server."
 					Exit Select
 			End Select
-			ReportError(CType(ex, Exception))
+			ReportError(ex)
 		Catch ex As Exception
 			ReportError(ex)
 		End Try
@@ -701,11 +700,10 @@ Public Class FavoritesServerControl
 		writer.RenderBeginTag(HtmlTextWriterTag.Img)
 		writer.RenderEndTag()
 		If UserID <> Nothing AndAlso UserID <> "" Then
-			Dim UserIDCopy As String = New String(CType(UserID, Char()))
-			If UCase(Right(UserIDCopy, 1)) = "S" Then
-				writer.Write(HttpUtility.HtmlEncode(UserIDCopy) & "' Favorites")
+			If UCase(Right(UserID, 1)) = "S" Then
+				writer.Write(HttpUtility.HtmlEncode(UserID) & "' Favorites")
 			Else
-				writer.Write(HttpUtility.HtmlEncode(UserIDCopy) & "'s Favorites")
+				writer.Write(HttpUtility.HtmlEncode(UserID) & "'s Favorites")
 			End If
 		End If
 		writer.RenderEndTag()
