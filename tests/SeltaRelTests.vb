@@ -109,10 +109,10 @@ Public Class SeltaRelTests
         Page.PostBack(Control, "AddToFavorites&SeltaRel Home&" & Site)
         Assert.Contains("There is already a favorite with that name in this category.", Page.Page)
 
-        Dim Queried As String = Site & "?a=1&b=O'Brien"
+        Dim Queried As String = Site & "?a=1&b=O'Brien+Jr"
         Page.Open(Queried)
         Dim Script As String = Text.RegularExpressions.Regex.Match(Web.HttpUtility.HtmlDecode(Page.Page), "'AddToFavorites&' \+ document\.title \+ '&((?:[^'\\]|\\.)*)'\)").Groups(1).Value
-        Page.PostBack(Control, "AddToFavorites&Queried&Page&" & Text.RegularExpressions.Regex.Unescape(Script))
+        Page.PostBack(Control, "AddToFavorites&Queried&Page&" & Text.RegularExpressions.Regex.Unescape(Uri.UnescapeDataString(Script)))
         Assert.Contains("href=""" & Queried & """>Queried Page<", Web.HttpUtility.HtmlDecode(Page.Page))
     End Sub
 

@@ -733,8 +733,9 @@ Public Class FavoritesServerControl
 
 		Try
 			'Add postback to trigger javascript in the client files to add me, i.e., document.title to the favorites list.
-			'The address is URL-encoded so that its own & do not split the arguments, then escaped for the script string.
-			writer.AddAttribute(HtmlTextWriterAttribute.Href, "javascript:__doPostBack('" & Me.UniqueID & "', 'AddToFavorites&' + document.title + '&" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Page.Request.Url.AbsoluteUri)) & "')")
+			'The address is URL-encoded so that its own & do not split the arguments, its % escaped once more because the browser
+			'  percent-decodes a javascript: link before running it, then escaped for the script string.
+			writer.AddAttribute(HtmlTextWriterAttribute.Href, "javascript:__doPostBack('" & Me.UniqueID & "', 'AddToFavorites&' + document.title + '&" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Page.Request.Url.AbsoluteUri).Replace("%", "%25")) & "')")
 		Catch
 			'Must be a down-level client
 			writer.AddAttribute(HtmlTextWriterAttribute.Href, "http://msdn.microsoft.com")
